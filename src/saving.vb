@@ -1538,10 +1538,9 @@ Module saving
     Public Function import()
         Dim filename As String
         Dim name, value As String
-        ' tempFolderType is local here and shadows the module variable. The type read from the
-        ' file is therefore not seen by createfolder, which gets "" from ImportMsg and uses the
-        ' module value.
-        Dim folderpath, FilePath, subject, tempFolderType As String
+        ' tempFolderType is the module variable, as in the other readers, so createfolder, which
+        ' gets "" from ImportMsg, uses the type read from the file.
+        Dim folderpath, FilePath, subject As String
 
         folderpath = ""
         FilePath = ""
