@@ -1102,8 +1102,8 @@ Module saving
                     item1.OfficeLocation = findspr(Body, "OfficeLocation:")
                     item1.Department = findspr(Body, "DepartmentName:")
                     item1.HomeAddress = findspr(Body, "PostalAddress:")
-                    ' HomeAddressCountry, HomeAddressStreet and PrimaryTelephoneNumber are each
-                    ' assigned twice in this list. The later assignment is the one that is saved.
+                    ' HomeAddressCountry and HomeAddressStreet are each assigned twice in this
+                    ' list. The later assignment is the one that is saved.
                     item1.HomeAddressCountry = findspr(Body, "Country:")
                     item1.HomeAddressStreet = findspr(Body, "Locality:")
                     item1.BusinessTelephoneNumber = findspr(Body, "BusinessPhoneNumber1:")
@@ -1116,7 +1116,7 @@ Module saving
                     item1.CarTelephoneNumber = findspr(Body, "car_telephone_number:")
                     item1.OtherTelephoneNumber = findspr(Body, "other_telephone_number:")
                     item1.PagerNumber = findspr(Body, "pager_telephone_number:")
-                    item1.PrimaryTelephoneNumber = findspr(Body, "primary_fax_number:")
+                    item1.OtherFaxNumber = findspr(Body, "primary_fax_number:")
                     item1.HomeFaxNumber = findspr(Body, "home_fax_number:")
                     item1.TelexNumber = findspr(Body, "telex_number:")
                     item1.ISDNNumber = findspr(Body, "isdn_number:")
