@@ -730,8 +730,8 @@ Module saving
                            ByVal bodydata As String, _
                            ByVal emailFromPath As String)
 
-        ' Any failure, including a value that does not convert, is swallowed without a message,
-        ' and the task is not saved.
+        ' Any failure, including a value that does not convert, writes its message, and the task
+        ' is not saved.
         Try
             Dim rdoFolder As RDOFolder
             Dim mySessionApp As RDOSession
@@ -810,6 +810,7 @@ Module saving
                 End If
             End If
         Catch ex As Exception
+            System.Console.WriteLine(ex.Message)
         End Try
         Return ""
     End Function
@@ -1092,7 +1093,7 @@ Module saving
                     item1.Initials = findspr(Body, "Initials:")
                     item1.LastName = findspr(Body, "Surname:")
                     item1.Title = findspr(Body, "Title:")
-                    item1.Email1DisplayName = findspr(Body, "GenerationalAbbreviation:")
+                    item1.Suffix = findspr(Body, "GenerationalAbbreviation:")
                     item1.CallbackTelephoneNumber = findspr(Body, "CallbackPhoneNumber:")
                     item1.PrimaryTelephoneNumber = findspr(Body, "PrimaryPhoneNumber:")
                     item1.HomeTelephoneNumber = findspr(Body, "HomePhoneNumber:")
@@ -1401,36 +1402,36 @@ Module saving
             Dim returnFlag As String
             Dim values As String()
             If File.Exists(filename) Then
-                Dim objReader As New StreamReader(filename)
-                Do While objReader.Peek() <> -1
-                    value = objReader.ReadLine()
-                    If Left(value, 12) = "PSTFILENAME:" Then
-                        ' Each line needs at least three "<br>" parts. For example, "PSTFILENAME:
-                        ' C:\out\a.pst<br>PSTFILENAME: Archive<br>" splits into three parts, the
-                        ' last one empty.
-                        values = Split(value, "<br>")
-                        If UBound(values) > 1 Then
-                            ' +13 skips the 12-character label and the one character after it. The
-                            ' first part is passed as the PST file path and the second as the
-                            ' store name.
-                            tempfoldername = Trim(Mid(values(0), InStr(values(0), "PSTFILENAME:") + 13))
-                            storename = Trim(Mid(values(1), InStr(values(1), "PSTFILENAME:") + 13))
-                            returnFlag = createstore(storename, tempfoldername)
+                Using objReader As New StreamReader(filename)
+                    Do While objReader.Peek() <> -1
+                        value = objReader.ReadLine()
+                        If Left(value, 12) = "PSTFILENAME:" Then
+                            ' Each line needs at least three "<br>" parts. For example, "PSTFILENAME:
+                            ' C:\out\a.pst<br>PSTFILENAME: Archive<br>" splits into three parts, the
+                            ' last one empty.
+                            values = Split(value, "<br>")
+                            If UBound(values) > 1 Then
+                                ' +13 skips the 12-character label and the one character after it. The
+                                ' first part is passed as the PST file path and the second as the
+                                ' store name.
+                                tempfoldername = Trim(Mid(values(0), InStr(values(0), "PSTFILENAME:") + 13))
+                                storename = Trim(Mid(values(1), InStr(values(1), "PSTFILENAME:") + 13))
+                                returnFlag = createstore(storename, tempfoldername)
+                            End If
+                        ElseIf Left(value, 11) = "FOLDERNAME:" Then
+                            values = Split(value, "<br>")
+                            If UBound(values) > 1 Then
+                                ' "FOLDERNAME:" is 11 characters and "type:" is 5. The +12 and +6 each
+                                ' skip one more character after the label. The type only affects the
+                                ' last folder of the path.
+                                foldername = Trim(Mid(values(0), InStr(values(0), "FOLDERNAME:") + 12))
+                                foldertype = Trim(Mid(values(1), InStr(values(1), "type:") + 6))
+                                createfolder(foldername, foldertype)
+                            End If
                         End If
-                    ElseIf Left(value, 11) = "FOLDERNAME:" Then
-                        values = Split(value, "<br>")
-                        If UBound(values) > 1 Then
-                            ' "FOLDERNAME:" is 11 characters and "type:" is 5. The +12 and +6 each
-                            ' skip one more character after the label. The type only affects the
-                            ' last folder of the path.
-                            foldername = Trim(Mid(values(0), InStr(values(0), "FOLDERNAME:") + 12))
-                            foldertype = Trim(Mid(values(1), InStr(values(1), "type:") + 6))
-                            createfolder(foldername, foldertype)
-                        End If
-                    End If
 
-                Loop
-                objReader.Close()
+                    Loop
+                End Using
             End If
 
 
@@ -1612,9 +1613,9 @@ Module saving
                         End If
                     End If
 
-                    ' Only the exact value "Unread" in messageFlag makes the item unread. Every
+                    ' Only "Unread", in any casing, in messageFlag makes the item unread. Every
                     ' other value, including an empty one, saves it as read.
-                    If messageFlag = "Unread" Then
+                    If LCase(messageFlag) = "unread" Then
                         rdoMail.UnRead = True
                     Else
                         rdoMail.UnRead = False
@@ -1673,7 +1674,7 @@ Module saving
                     ' Sent is set before any other property of the new item.
                     rdoMail.Sent = True
                     ' Same "Unread" rule as in ImportMsg. Here it is applied before Import.
-                    If messageFlag = "Unread" Then
+                    If LCase(messageFlag) = "unread" Then
                         rdoMail.UnRead = True
                     Else
                         rdoMail.UnRead = False

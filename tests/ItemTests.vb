@@ -30,6 +30,7 @@ Public Class ItemTests
         Assert.Equal("Subject value", item.<Subject>.Value)
         Assert.Equal("FileUnder value", item.<FullName>.Value)
         Assert.Equal("Surname value", item.<LastName>.Value)
+        Assert.Equal("GenerationalAbbreviation value", item.<Suffix>.Value)
         Assert.Equal("PrimaryPhoneNumber value", item.<PrimaryTelephoneNumber>.Value)
         Assert.Equal("primary_fax_number value", item.<OtherFaxNumber>.Value)
         Assert.Equal("home_address_street value", item.<HomeAddressStreet>.Value)

@@ -151,7 +151,7 @@ Public Class RDOContactItem
     Public Property Initials As String
     Public Property LastName As String
     Public Property Title As String
-    Public Property Email1DisplayName As String
+    Public Property Suffix As String
     Public Property CallbackTelephoneNumber As String
     Public Property PrimaryTelephoneNumber As String
     Public Property HomeTelephoneNumber As String
