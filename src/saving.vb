@@ -70,9 +70,8 @@ Module saving
     ''' </summary>
     Public Function folder()
         Dim filename As String
-        Dim name, value As String
+        Dim value As String
         Dim folderpath As String = ""
-        Dim body As String = ""
         ' This local shadows the module-level tempFolderType. The value read here is passed
         ' explicitly to createfolder and leaves the module value unchanged.
         Dim tempFolderType As String
@@ -100,7 +99,7 @@ Module saving
 
         Try
             Dim rdoFolder As RDOFolder
-            Dim mySessionApp As RDOSession = New RDOSession
+            Dim mySessionApp As RDOSession
             mySessionApp = CreateObject("Redemption.RDOSession", "")
             mySessionApp.Logon()
             If mySessionApp.LoggedOn = True Then
@@ -126,11 +125,10 @@ Module saving
     ''' </summary>
     Public Function journal1()
         Dim filename As String
-        Dim name, value As String
+        Dim value As String
         Dim attachment As String
         Dim body As String
         Dim bodyformat As String
-        Dim emailFromPath As String
         Dim emailSenderName As String
         Dim emailSenderEmailAddress As String
         Dim emaildate As String
@@ -241,10 +239,7 @@ Module saving
                 ' If the lookup returned Nothing, this call throws and the outer handler takes
                 ' over.
                 If rdoFolder.ToString <> "" Then
-                    Dim AddressEntry
                     Dim item1 As RDOJournalItem
-
-                    Dim NewItem As RDOMail
                     ' The result is used as an RDOJournalItem, so the item type passed to Add must
                     ' stay in step with that declared type.
                     item1 = rdoFolder.Items.Add(4)
@@ -327,21 +322,15 @@ Module saving
     ''' </summary>
     Public Function notes()
         Dim filename As String
-        Dim name, value As String
-        Dim attachment As String
+        Dim value As String
         Dim body As String
         Dim bodyformat As String
-        Dim emailFromPath As String
-        Dim emailSenderName As String
-        Dim emailSenderEmailAddress As String
         Dim emaildate As String
         Dim folderpath As String = ""
         Dim Subject As String = ""
-        Dim szTo As String
         bodyformat = ""
         emaildate = ""
         body = ""
-        attachment = ""
 
         Try
             filename = System.Windows.Forms.Application.StartupPath() & "\body.txt"
@@ -409,10 +398,7 @@ Module saving
 
                 End Try
                 If rdoFolder.ToString <> "" Then
-                    Dim AddressEntry
                     Dim item1 As RDONoteItem
-
-                    Dim NewItem As RDOMail
                     ' Created with the sticky note message class; the result is used as an
                     ' RDONoteItem.
                     item1 = rdoFolder.Items.Add("IPM.StickyNote")
@@ -452,13 +438,11 @@ Module saving
     ''' </summary>
     Public Function meeting()
         Try
-            Dim s As String = ""
             Dim filename As String
-            Dim name, value As String
+            Dim value As String
             Dim attachment As String
             Dim body As String = ""
             Dim bodyformat As String
-            Dim emailFromPath As String
             Dim emailSenderName As String = ""
             Dim emailSenderEmailAddress As String = ""
             Dim scDate As String = ""
@@ -539,7 +523,7 @@ Module saving
         Try
             Dim strAttach As String
             Dim lngPos
-            Dim lngLastPos, lngStrLen, index As Integer
+            Dim lngStrLen, index As Integer
             Dim mySessionApp As RDOSession
             mySessionApp = CreateObject("Redemption.RDOSession", "")
             mySessionApp.Logon()
@@ -630,19 +614,13 @@ Module saving
     ''' </summary>
     Public Function task()
         Try
-            Dim start As Integer = FreeFile()
-            Dim fin As Integer = FreeFile()
-            Dim msgbody, body, value, name, filename As String
+            Dim body, value, filename As String
             Dim attachment As String = ""
             Dim bodyformat As String = ""
             Dim emailFromPath As String = ""
             Dim emailSenderName As String = ""
-            Dim emailSenderEmailAddress As String = ""
-            Dim emaildate As String = ""
             Dim folderpath As String = ""
             Dim Subject As String = ""
-            Dim result As Object
-            Dim returnFlag As String
             Dim StartDate As String = ""
             Dim DueDate As String = ""
             Dim itemStatus As String = ""
@@ -747,7 +725,6 @@ Module saving
 
                 End Try
                 If rdoFolder.ToString <> "" Then
-                    Dim AddressEntry
                     Dim item1 As RDOTaskItem
 
                     ' The result is used as an RDOTaskItem, so the item type passed to Add must
@@ -820,14 +797,9 @@ Module saving
     ''' </summary>
     Public Function appointment()
 
-        Dim start As Integer = FreeFile()
-        Dim fin As Integer = FreeFile()
-        Dim msgbody, body, value, name, filename As String
+        Dim body, value, filename As String
         Dim attachment As String = ""
         Dim bodyformat As String = ""
-        Dim emailFromPath As String = ""
-        Dim emailSenderName As String = ""
-        Dim emailSenderEmailAddress As String = ""
         Dim folderpath As String = ""
         Dim StartTime As String = ""
         Dim EndTime As String = ""
@@ -838,8 +810,6 @@ Module saving
         Dim LastEffectiveTime As String = ""
         Dim BusyStatus As String = ""
         Dim Subject As String = ""
-        Dim result As Object
-        Dim returnFlag As String
         body = ""
         filename = System.Windows.Forms.Application.StartupPath() & "\body.txt"
 
@@ -908,7 +878,7 @@ Module saving
         Try
             Dim strAttach As String
             Dim lngPos
-            Dim lngLastPos, lngStrLen, index As Integer
+            Dim lngStrLen, index As Integer
             Dim mySessionApp As RDOSession
             mySessionApp = CreateObject("Redemption.RDOSession", "")
             mySessionApp.Logon()
@@ -1017,7 +987,6 @@ Module saving
     ''' </summary>
     Public Function contact()
         Dim filename As String
-        Dim name, value As String
         Dim Body As String = ""
         Dim contentBody As String = ""
 
@@ -1070,7 +1039,6 @@ Module saving
                     rdoFolder = mySessionApp.GetFolderFromPath(MailboxFolderPath)
                 End Try
                 If rdoFolder.ToString <> "" Then
-                    Dim AddressEntry
                     Dim item1 As RDOContactItem
                     ' The result is used as an RDOContactItem, so the item type passed to Add must
                     ' stay in step with that declared type.
@@ -1395,11 +1363,9 @@ Module saving
 
         Try
             Dim filename As String
-            Dim name, value As String
-            Dim savepath As String
+            Dim value As String
             filename = System.Windows.Forms.Application.StartupPath() & "\saving.txt"
             Dim foldername, foldertype, tempfoldername, storename As String
-            Dim returnFlag As String
             Dim values As String()
             If File.Exists(filename) Then
                 Using objReader As New StreamReader(filename)
@@ -1416,7 +1382,7 @@ Module saving
                                 ' store name.
                                 tempfoldername = Trim(Mid(values(0), InStr(values(0), "PSTFILENAME:") + 13))
                                 storename = Trim(Mid(values(1), InStr(values(1), "PSTFILENAME:") + 13))
-                                returnFlag = createstore(storename, tempfoldername)
+                                createstore(storename, tempfoldername)
                             End If
                         ElseIf Left(value, 11) = "FOLDERNAME:" Then
                             values = Split(value, "<br>")
@@ -1447,9 +1413,8 @@ Module saving
     ''' </summary>
     Public Function mail()
         Dim filename As String
-        Dim name, value As String
-        Dim folderpath, emailto, cc, bcc, emailtype, attachment, bodyPath, emaildate, imaportfrom, emlFilePath, body As String
-        Dim attcontent As String
+        Dim value As String
+        Dim folderpath, emailto, cc, bcc, emailtype, attachment, bodyPath, emaildate, imaportfrom, body As String
         Dim Subject As String = ""
         folderpath = ""
         bodyPath = ""
@@ -1461,8 +1426,6 @@ Module saving
         attachment = ""
         emaildate = ""
         imaportfrom = ""
-        emlFilePath = ""
-        Dim start As Integer = FreeFile()
         Try
             filename = System.Windows.Forms.Application.StartupPath() & "\mailsaving.txt"
 
@@ -1538,7 +1501,7 @@ Module saving
     ''' </summary>
     Public Function import()
         Dim filename As String
-        Dim name, value As String
+        Dim value As String
         ' tempFolderType is the module variable, as in the other readers, so createfolder, which
         ' gets "" from ImportMsg, uses the type read from the file.
         Dim folderpath, FilePath, subject As String
@@ -1656,7 +1619,6 @@ Module saving
 
         Dim strAttachFile As String
         Dim rdoFolder As RDOFolder
-        Dim myFolderPath As String
         Dim mySessionApp As New RDOSession
         Try
             mySessionApp = CreateObject("Redemption.RDOSession", "")
@@ -1786,8 +1748,6 @@ Module saving
     Public Function createfolder(ByVal folderpath As String, ByVal ItemType As String) As String
 
         Dim value As String
-        Dim folderName As String
-        Dim ItemTypeNumv As Integer
         Dim flag As Integer
 
         ' An empty type falls back to the module-level tempFolderType. That value is set by the
@@ -1802,10 +1762,8 @@ Module saving
         rdoSession = CreateObject("Redemption.RDOSession")
         rdoSession.Logon()
         If rdoSession.LoggedOn = True Then
-            Dim iCount As Integer
             Dim iCountLevel As Integer
             iCountLevel = 0
-            iCount = 0
             Dim pathParts() As String
 
             ' For "\\Store\A\B" the parts are "", "", "Store", "A", "B". Level 3 is therefore the
@@ -1908,9 +1866,6 @@ Module saving
             rdoSession = CreateObject("Redemption.RDOSession")
             rdoSession.Logon()
             If rdoSession.LoggedOn = True Then
-
-                Dim iStoreCountBefore As Integer
-                iStoreCountBefore = rdoSession.Stores.Count
 
                 Dim rdoStore1 As RDOStore
                 rdoStore1 = rdoSession.Stores.AddPSTStore(storepath, 2, storename)
