@@ -49,7 +49,7 @@ Module saving
         ElseIf temp = "appointment" Then
             appointment()
         ElseIf temp = "journal" Then
-            journal1()
+            journal()
         ElseIf temp = "notes" Then
             notes()
         ElseIf temp = "task" Then
@@ -123,7 +123,7 @@ Module saving
     ''' Reads body.txt and journalsaving.txt and saves one journal entry. A reading error is shown
     ''' in a message box, and the save still runs with whatever was read.
     ''' </summary>
-    Public Function journal1()
+    Public Function journal()
         Dim filename As String
         Dim value As String
         Dim attachment As String
@@ -363,7 +363,7 @@ Module saving
 
             End If
 
-            ' Same "Deleted Items" rewrite as in journal1.
+            ' Same "Deleted Items" rewrite as in journal.
             folderpath = Replace(folderpath, "Deleted Items", "Deleted-Items")
             NotesSave(folderpath, Subject, emaildate, bodyformat, body)
 
@@ -498,7 +498,7 @@ Module saving
 
             End If
 
-            ' Same "Deleted Items" rewrite as in journal1.
+            ' Same "Deleted Items" rewrite as in journal.
             folderpath = Replace(folderpath, "Deleted Items", "Deleted-Items")
             MeetingSave(folderpath, Subject, emailSenderName, scDate, szTo, szCC, szBCC, attachment, bodyformat, body, emailSenderEmailAddress)
         Catch ex As Exception
@@ -628,7 +628,6 @@ Module saving
             Dim ActualEffort As String = ""
             Dim TotalEffort As String = ""
             Dim Duration As String = ""
-            Dim emailToPath As String = ""
             body = ""
             filename = System.Windows.Forms.Application.StartupPath() & "\body.txt"
 
@@ -668,7 +667,7 @@ Module saving
                         ElseIf Left(value, Len("bodytype:")) = "bodytype:" Then
                             bodyformat = Trim(Mid(value, InStr(value, "bodytype:") + Len("bodytype:")))
                         ElseIf Left(value, Len("PATH:")) = "PATH:" Then
-                            emailToPath = Trim(Mid(value, InStr(value, "PATH:") + Len("PATH:")))
+                            emailFromPath = Trim(Mid(value, InStr(value, "PATH:") + Len("PATH:")))
                         ElseIf Left(value, Len("tempFolderType:")) = "tempFolderType:" Then
                             tempFolderType = Trim(Mid(value, InStr(value, "tempFolderType:") + Len("tempFolderType:")))
                         End If
@@ -678,9 +677,9 @@ Module saving
                 objReader1.Close()
             End If
 
-            ' Same "Deleted Items" rewrite as in journal1.
+            ' Same "Deleted Items" rewrite as in journal.
             folderpath = Replace(folderpath, "Deleted Items", "Deleted-Items")
-            TasksSave(folderpath, Subject, emailSenderName, StartDate, DueDate, itemStatus, ActualEffort, TotalEffort, IsComplete, attachment, bodyformat, body, emailToPath)
+            TasksSave(folderpath, Subject, emailSenderName, StartDate, DueDate, itemStatus, ActualEffort, TotalEffort, IsComplete, attachment, bodyformat, body, emailFromPath)
         Catch ex As Exception
             System.Console.WriteLine(ex.Message)
         End Try
@@ -855,7 +854,7 @@ Module saving
             Loop
             objReader1.Close()
         End If
-        ' Same "Deleted Items" rewrite as in journal1.
+        ' Same "Deleted Items" rewrite as in journal.
         folderpath = Replace(folderpath, "Deleted Items", "Deleted-Items")
         appointmentSave(folderpath, Subject, StartTime, EndTime, Duration, Location, RecurrencePattern, FirstEffectiveTime, LastEffectiveTime, BusyStatus, attachment, bodyformat, body)
 
@@ -1176,12 +1175,11 @@ Module saving
     ''' gives an empty string. So does an index past the last segment, which is caught and logged to
     ''' the console.
     ''' </summary>
-    Public Function findspr(ByVal vale As String, ByVal finds As String) As String
+    Public Function findspr(ByVal record As String, ByVal finds As String) As String
         Dim Length As Integer = Len(finds)
         Dim Result As String = ""
         Try
-            Dim Temp As String = vale
-            Dim values As Object = Split(Temp, "<br>")
+            Dim values As Object = Split(record, "<br>")
             ' UBound > 1 means at least three segments. For example, "FolderPath:
             ' \\S\Contacts<br>Creationtime: x<br>Subject: A" splits into three parts, and UBound
             ' is 2.
@@ -1365,7 +1363,7 @@ Module saving
             Dim filename As String
             Dim value As String
             filename = System.Windows.Forms.Application.StartupPath() & "\saving.txt"
-            Dim foldername, foldertype, tempfoldername, storename As String
+            Dim foldername, foldertype, storepath, storename As String
             Dim values As String()
             If File.Exists(filename) Then
                 Using objReader As New StreamReader(filename)
@@ -1380,9 +1378,9 @@ Module saving
                                 ' +13 skips the 12-character label and the one character after it. The
                                 ' first part is passed as the PST file path and the second as the
                                 ' store name.
-                                tempfoldername = Trim(Mid(values(0), InStr(values(0), "PSTFILENAME:") + 13))
+                                storepath = Trim(Mid(values(0), InStr(values(0), "PSTFILENAME:") + 13))
                                 storename = Trim(Mid(values(1), InStr(values(1), "PSTFILENAME:") + 13))
-                                createstore(storename, tempfoldername)
+                                createstore(storename, storepath)
                             End If
                         ElseIf Left(value, 11) = "FOLDERNAME:" Then
                             values = Split(value, "<br>")
@@ -1414,7 +1412,7 @@ Module saving
     Public Function mail()
         Dim filename As String
         Dim value As String
-        Dim folderpath, emailto, cc, bcc, emailtype, attachment, bodyPath, emaildate, imaportfrom, body As String
+        Dim folderpath, emailto, cc, bcc, emailtype, attachment, bodyPath, emaildate, importFrom, body As String
         Dim Subject As String = ""
         folderpath = ""
         bodyPath = ""
@@ -1425,7 +1423,7 @@ Module saving
         emailtype = ""
         attachment = ""
         emaildate = ""
-        imaportfrom = ""
+        importFrom = ""
         Try
             filename = System.Windows.Forms.Application.StartupPath() & "\mailsaving.txt"
 
@@ -1453,7 +1451,7 @@ Module saving
                     ElseIf Left(value, 5) = "DATE:" Then
                         emaildate = Trim(Mid(value, InStr(value, "DATE:") + 5))
                     ElseIf Left(value, 5) = "PATH:" Then
-                        imaportfrom = Trim(Mid(value, InStr(value, "PATH:") + 5))
+                        importFrom = Trim(Mid(value, InStr(value, "PATH:") + 5))
                     ElseIf Left(value, 9) = "BODYPATH:" Then
                         bodyPath = Trim(Mid(value, InStr(value, "BODYPATH:") + 9))
                     ElseIf Left(value, 5) = "Flag:" Then
@@ -1487,9 +1485,9 @@ Module saving
         If messageFlag = "" & Not messageFlag = "UnRead" Then
             messageFlag = "Read"
         End If
-        ' Same "Deleted Items" rewrite as in journal1.
+        ' Same "Deleted Items" rewrite as in journal.
         folderpath = Replace(folderpath, "Deleted Items", "Deleted-Items")
-        emailsaving(folderpath, Subject, emailto, cc, bcc, emailtype, attachment, emaildate, imaportfrom, body)
+        emailsaving(folderpath, Subject, emailto, cc, bcc, emailtype, attachment, emaildate, importFrom, body)
 
         Return "save"
 
@@ -1536,20 +1534,20 @@ Module saving
         If messageFlag = "" & Not messageFlag = "UnRead" Then
             messageFlag = "Read"
         End If
-        ' Same "Deleted Items" rewrite as in journal1.
+        ' Same "Deleted Items" rewrite as in journal.
         folderpath = Replace(folderpath, "Deleted Items", "Deleted-Items")
         ImportMsg(folderpath, FilePath, subject)
         Return "save"
     End Function
 
     ''' <summary>
-    ''' Creates a message in the folder, fills it from the file at imaportfrom when that file
+    ''' Creates a message in the folder, fills it from the file at importFrom when that file
     ''' exists, then sets the subject and read state. A missing file still saves an item carrying
     ''' only the subject. An exception also returns "true", so the result does not tell success from
     ''' failure.
     ''' </summary>
     Public Function ImportMsg(ByVal MailboxFolderPath As String, _
-                       ByVal imaportfrom As String, _
+                       ByVal importFrom As String, _
                        ByVal Subject As String) As String
 
 
@@ -1570,9 +1568,9 @@ Module saving
 
                     Dim rdoMail As RDOMail = rdoFolder.Items.Add
                     rdoMail.Sent = True
-                    If imaportfrom <> "" Then
-                        If File.Exists(imaportfrom) Then
-                            rdoMail.Import(imaportfrom, 3)
+                    If importFrom <> "" Then
+                        If File.Exists(importFrom) Then
+                            rdoMail.Import(importFrom, 3)
                         End If
                     End If
 
@@ -1613,7 +1611,7 @@ Module saving
                                ByVal emailtype As String, _
                                ByVal attachment As String, _
                                ByVal emaildate As String, _
-                               ByVal imaportfrom As String, _
+                               ByVal importFrom As String, _
                                ByVal body As String) As String
 
 
@@ -1641,12 +1639,12 @@ Module saving
                     Else
                         rdoMail.UnRead = False
                     End If
-                    If imaportfrom <> "" Then
-                        If File.Exists(imaportfrom) Then
+                    If importFrom <> "" Then
+                        If File.Exists(importFrom) Then
 
                             ' The import format number differs from the one ImportMsg passes. Both
                             ' are handed to Import exactly as given.
-                            rdoMail.Import(imaportfrom, 1024)
+                            rdoMail.Import(importFrom, 1024)
                         End If
                     End If
                     ' Set after Import, so the SUBJECT line replaces any imported subject, even
@@ -1747,7 +1745,7 @@ Module saving
     ''' </summary>
     Public Function createfolder(ByVal folderpath As String, ByVal ItemType As String) As String
 
-        Dim value As String
+        Dim name As String
         Dim flag As Integer
 
         ' An empty type falls back to the module-level tempFolderType. That value is set by the
@@ -1770,24 +1768,22 @@ Module saving
             ' store name, and levels 4 and up are folders.
             pathParts = folderpath.Split("\")
 
-            For Each value In pathParts
+            For Each name In pathParts
                 iCountLevel = iCountLevel + 1
                 If iCountLevel = 3 Then
-                    MailBoxName = "\\" & value
+                    MailBoxName = "\\" & name
                 End If
                 If iCountLevel > 3 Then
-                    Dim rdoStore1 As RDOFolder
+                    Dim parentFolder As RDOFolder
                     ' The parent folder is fetched before MailBoxName is extended with this level.
                     ' This lookup is outside any Try, so a store that is not open makes
                     ' createfolder throw to its caller.
-                    rdoStore1 = rdoSession.GetFolderFromPath(MailBoxName)
-                    MailBoxName = MailBoxName & "\" & value
-                    Dim path As String = MailBoxName
-                    Dim name As String = value
-                    Dim DestinationFoler As RDOFolder
+                    parentFolder = rdoSession.GetFolderFromPath(MailBoxName)
+                    MailBoxName = MailBoxName & "\" & name
+                    Dim DestinationFolder As RDOFolder
                     ' A lookup that throws is taken to mean the folder does not exist yet.
                     Try
-                        DestinationFoler = rdoSession.GetFolderFromPath(path)
+                        DestinationFolder = rdoSession.GetFolderFromPath(MailBoxName)
                         flag = 1
                         Console.WriteLine("Already created folder successfully")
                     Catch ex As Exception
@@ -1802,19 +1798,19 @@ Module saving
                             Try
 
                                 If name = "Inbox" Then
-                                    rdoStore1.Folders.Add(name, 6)
+                                    parentFolder.Folders.Add(name, 6)
                                 ElseIf name = "Calendar" Or ItemType = "calendar" Then
-                                    rdoStore1.Folders.Add(name, 9)
+                                    parentFolder.Folders.Add(name, 9)
                                 ElseIf name = "Contacts" Or ItemType = "contact" Then
-                                    rdoStore1.Folders.Add(name, 10)
+                                    parentFolder.Folders.Add(name, 10)
                                 ElseIf name = "Journal" Or ItemType = "journal" Then
-                                    rdoStore1.Folders.Add(name, 11)
+                                    parentFolder.Folders.Add(name, 11)
                                 ElseIf name = "Notes" Or ItemType = "note" Then
-                                    rdoStore1.Folders.Add(name, 12)
+                                    parentFolder.Folders.Add(name, 12)
                                 ElseIf name = "Tasks" Or ItemType = "task" Then
-                                    rdoStore1.Folders.Add(name, 13)
+                                    parentFolder.Folders.Add(name, 13)
                                 Else
-                                    rdoStore1.Folders.Add(name, 18)
+                                    parentFolder.Folders.Add(name, 18)
                                 End If
                                 Console.WriteLine("create folder successfully" & MailBoxName)
                             Catch ex As Exception
@@ -1825,19 +1821,19 @@ Module saving
                             ' ItemType is ignored at these levels.
                             Try
                                 If name = "Inbox" Then
-                                    rdoStore1.Folders.Add(name, 6)
+                                    parentFolder.Folders.Add(name, 6)
                                 ElseIf name = "Calendar" Then
-                                    rdoStore1.Folders.Add(name, 9)
+                                    parentFolder.Folders.Add(name, 9)
                                 ElseIf name = "Contacts" Then
-                                    rdoStore1.Folders.Add(name, 10)
+                                    parentFolder.Folders.Add(name, 10)
                                 ElseIf name = "Journal" Then
-                                    rdoStore1.Folders.Add(name, 11)
+                                    parentFolder.Folders.Add(name, 11)
                                 ElseIf name = "Notes" Then
-                                    rdoStore1.Folders.Add(name, 12)
+                                    parentFolder.Folders.Add(name, 12)
                                 ElseIf name = "Tasks" Then
-                                    rdoStore1.Folders.Add(name, 13)
+                                    parentFolder.Folders.Add(name, 13)
                                 Else
-                                    rdoStore1.Folders.Add(name, 18)
+                                    parentFolder.Folders.Add(name, 18)
                                 End If
                                 Console.WriteLine("create folder successfully" & MailBoxName)
                             Catch ex As Exception
@@ -1867,9 +1863,9 @@ Module saving
             rdoSession.Logon()
             If rdoSession.LoggedOn = True Then
 
-                Dim rdoStore1 As RDOStore
-                rdoStore1 = rdoSession.Stores.AddPSTStore(storepath, 2, storename)
-                rdoStore1.Name = storename
+                Dim rdoStore As RDOStore
+                rdoStore = rdoSession.Stores.AddPSTStore(storepath, 2, storename)
+                rdoStore.Name = storename
                 createstore = storename
                 ' Recorded as the current mailbox root. createfolder rebuilds MailBoxName from the
                 ' third part of each path, so this value is replaced on the next createfolder
