@@ -580,13 +580,13 @@ Module saving
                             If lngPos <> 0 Then
                                 strAttach = Mid(strAttachmentsToAdd, index, lngPos - index)
                                 index = lngPos + 1
-                                If System.IO.File.Exists(strAttach) Then
+                                If File.Exists(strAttach) Then
                                     myMeetingItem.Attachments.Add(strAttach)
                                 End If
                             Else
                                 strAttach = Mid(strAttachmentsToAdd, index)
                                 index = lngStrLen
-                                If System.IO.File.Exists(strAttach) Then
+                                If File.Exists(strAttach) Then
                                     myMeetingItem.Attachments.Add(strAttach)
                                 End If
                             End If
@@ -917,13 +917,13 @@ Module saving
                             If lngPos <> 0 Then
                                 strAttach = Mid(strAttachmentsToAdd, index, lngPos - index)
                                 index = lngPos + 1
-                                If System.IO.File.Exists(strAttach) Then
+                                If File.Exists(strAttach) Then
                                     myapptitem.Attachments.Add(strAttach)
                                 End If
                             Else
                                 strAttach = Mid(strAttachmentsToAdd, index)
                                 index = lngStrLen
-                                If System.IO.File.Exists(strAttach) Then
+                                If File.Exists(strAttach) Then
                                     myapptitem.Attachments.Add(strAttach)
                                 End If
                             End If
@@ -973,7 +973,7 @@ Module saving
             End If
 
         Catch ex As Exception
-            Console.WriteLine(ex.Message.ToString())
+            Console.WriteLine(ex.Message)
         End Try
         Return ""
     End Function
@@ -1119,7 +1119,7 @@ Module saving
                     End If
                     value = findspr(Body, "birthday:")
                     If value <> "" Then
-                        item1.Birthday = CDate(findspr(Body, "birthday:"))
+                        item1.Birthday = CDate(value)
                     End If
                     item1.ManagerName = findspr(Body, "manager_name:")
                     item1.NickName = findspr(Body, "nickname:")
@@ -1400,7 +1400,7 @@ Module saving
 
 
         Catch ex As Exception
-            System.Console.WriteLine(ex.Message.ToString())
+            System.Console.WriteLine(ex.Message)
         End Try
         Return ""
 
